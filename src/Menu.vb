@@ -301,6 +301,11 @@ Public Class Menu
                 ' LlenarTablaProveedores runs once per chunk and only inserts.
                 VaciarTabla(TBLREMITOSPROV)
             End If
+            ' A full article import (offset 0) empties TBLARTICULOS only once the server has
+            ' answered, so the stored articles are kept when it cannot be reached.
+            If strImportar = "ARTICULOS" And progreso = 0 Then
+                VaciarTabla(TBLARTICULOS)
+            End If
 
             ' mientras tenga datos para procesar 
             While datosLeidos > 0
@@ -1334,10 +1339,7 @@ Public Class Menu
         pb.Visible = True
 
         ' A nonzero offset keeps the existing rows, so a resume appends. Only a start from 0
-        ' empties TBLARTICULOS.
-        If ultimo = 0 Then
-            VaciarTabla(TBLARTICULOS)
-        End If
+        ' empties TBLARTICULOS, in ImportarDatos once the server answers.
 
         ' progreso starts at the offset, so the "Arts:" label counts all stored rows, not just
         ' this run's.

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Threading
+Imports System.Threading.Tasks
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -38,6 +39,29 @@ Public Module Ayuda
         hilo.IsBackground = True
         hilo.Start()
     End Sub
+
+    ''' <summary>A one-request HTTP proxy on 127.0.0.1:puerto that passes the request on to the
+    ''' stand-in server; its result is the request line it got.</summary>
+    Public Function Proxy(ByVal puerto As Integer) As Task(Of String)
+        Dim escucha As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, puerto)
+        escucha.Start()
+        Return Task.Run(
+            Function()
+                Dim linea As String
+                Using cliente As Net.Sockets.TcpClient = escucha.AcceptTcpClient(), flujo As Net.Sockets.NetworkStream = cliente.GetStream()
+                    Dim lector As New StreamReader(flujo)
+                    linea = lector.ReadLine()
+                    While lector.ReadLine() <> ""
+                    End While
+                    Dim cuerpo() As Byte = New Net.WebClient().DownloadData("http://127.0.0.1:" & Server.PUERTO & New Uri(linea.Split(" "c)(1)).PathAndQuery)
+                    Dim cabecera() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: " & cuerpo.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                    flujo.Write(cabecera, 0, cabecera.Length)
+                    flujo.Write(cuerpo, 0, cuerpo.Length)
+                End Using
+                escucha.Stop()
+                Return linea
+            End Function)
+    End Function
 
     Public Sub Detener()
         If oyente IsNot Nothing Then oyente.Close()

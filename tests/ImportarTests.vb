@@ -1,0 +1,115 @@
+Imports System.IO
+
+Public Class ImportarTests
+
+    ''' <summary>Opens the main window, runs accion on it and returns every text its label showed.</summary>
+    Private Shared Function Importar(ByVal accion As Action(Of Menu)) As List(Of String)
+        Dim etiquetas As New List(Of String)
+        EnVentana(Sub()
+                      Dim m As Menu = AbrirMenu()
+                      AddHandler m.lblProgreso.TextChanged, Sub() etiquetas.Add(m.lblProgreso.Text)
+                      accion(m)
+                  End Sub)
+        Return etiquetas
+    End Function
+
+    <Fact>
+    Public Sub ImportarAreas_GuardaLasAreasDelServidor()
+        NuevaCarpeta()
+        IniciarServidor()
+        Dim etiquetas As List(Of String) = Importar(Sub(m) m.MenuItem4.PerformClick())
+        Assert.Contains("Areas: 12", etiquetas)
+        Assert.Equal({"Importacion de Areas terminada."}, Mensajes)
+        Dim areas As List(Of String) = Filas("select id_area, area from areas order by id_area", 2)
+        Assert.Equal(12, areas.Count)
+        Assert.Equal("1|Depósito Central", areas(0))
+    End Sub
+
+    <Fact>
+    Public Sub ImportarProveedores_GuardaLosProveedoresYBorraElArchivo()
+        NuevaCarpeta()
+        IniciarServidor()
+        Importar(Sub(m) m.MenuItem14.PerformClick())
+        Assert.Equal({"Importacion de Proveedores terminada."}, Mensajes)
+        Dim proveedores As List(Of String) = Filas("select id_proveedor, proveedor from proveedores order by id_proveedor", 2)
+        Assert.Equal(10, proveedores.Count)
+        Assert.Equal("10|Gráfica Rápida", proveedores(9))
+        Assert.False(File.Exists("proveedores.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub ImportarArticulos_DesdeLaImagen_VaciaLaTablaYLaLlena()
+        NuevaCarpeta()
+        IniciarServidor()
+        Importar(Sub(m) Ejecutar("insert into articulos values (999, 'Viejo', '1', '1')"))
+        Importar(Sub(m) Pulsar(m.PictureBox6))
+        Assert.Equal({"Importacion de Articulos terminada."}, Mensajes)
+        Dim articulos As List(Of String) = Filas("select id_articulo, articulo, cod_barras, cant from articulos", 4)
+        Assert.Equal(13, articulos.Count)
+        Assert.Equal("101|Tornillo 3mm|7790001|1", articulos(0))
+        Assert.Equal("103|Tuerca 3mm|7790003|12", articulos(2))
+        Assert.Equal("109|Cinta embalar||1", articulos(8))
+    End Sub
+
+    <Fact>
+    Public Sub DesdeUltimoArticulo_AgregaSoloLosNuevos()
+        NuevaCarpeta()
+        IniciarServidor()
+        Importar(Sub(m) m.MenuItem5.PerformClick())
+        File.AppendAllText(Path.Combine(Carpeta, "articulos.txt"), "114,Cloro,7790014,4" & vbLf & "115,Escoba,7790015,1" & vbLf)
+        Importar(Sub(m) m.MenuItem6.PerformClick())
+        Assert.Equal({"Importacion de Articulos terminada."}, Mensajes)
+        Dim ids As List(Of String) = Filas("select id_articulo from articulos")
+        Assert.Equal(15, ids.Count)
+        Assert.Equal(15, ids.Distinct().Count())
+        Assert.Equal("114|Cloro|7790014|4", Filas("select * from articulos where id_articulo = 114", 4).Single())
+    End Sub
+
+    <Fact>
+    Public Sub ImportarArticulos_RegistroCortadoEntreDosLecturas_SeGuardaEntero()
+        NuevaCarpeta()
+        ' 700 records of 30 characters or more: the 16000-character reads cut one of them.
+        File.WriteAllLines(Path.Combine(Carpeta, "articulos.txt"),
+                           Enumerable.Range(1, 700).Select(Function(i) i & ",Articulo numero " & i & ",779" & i.ToString("D5") & ",2"))
+        IniciarServidor()
+        Importar(Sub(m) m.MenuItem5.PerformClick())
+        Dim articulos As List(Of String) = Filas("select id_articulo, articulo, cod_barras, cant from articulos", 4)
+        Assert.Equal(Enumerable.Range(1, 700).Select(Function(i) i & "|Articulo numero " & i & "|779" & i.ToString("D5") & "|2"), articulos)
+    End Sub
+
+    <Fact>
+    Public Sub ServidorCaido_CadaImportacionLoDiceYConservaLoGuardado()
+        NuevaCarpeta()
+        IniciarServidor()
+        Importar(Sub(m)
+                     m.MenuItem4.PerformClick()
+                     m.MenuItem14.PerformClick()
+                     m.MenuItem5.PerformClick()
+                 End Sub)
+        Detener()
+        Importar(Sub(m)
+                     m.MenuItem4.PerformClick()
+                     m.MenuItem14.PerformClick()
+                     m.MenuItem5.PerformClick()
+                     m.MenuItem6.PerformClick()
+                 End Sub)
+        Dim url As String = "Imposible Conectar con Host (URL:http://127.0.0.1:8765/regente/_plugins/mobile/"
+        Assert.Equal({url & "aPocketArea.php)", url & "aProveedores.php)", url & "aPocketArticulo.php?progreso=0&ventana=2500)",
+                      url & "aPocketArticulo.php?progreso=13&ventana=2500)"}, Mensajes)
+        Assert.Equal("12", Filas("select count(*) from areas").Single())
+        Assert.Equal("10", Filas("select count(*) from proveedores").Single())
+        Assert.Equal("13", Filas("select count(*) from articulos").Single())
+    End Sub
+
+    <Fact>
+    Public Sub ConProxy_LaImportacionPasaPorElProxyIndicado()
+        ' The server named in ipServer cannot be reached but through the proxy.
+        NuevaCarpeta("<general><ipServer>backoffice.invalid</ipServer><proxy>1;127.0.0.1;8766;usuario;clave</proxy></general>")
+        IniciarServidor()
+        Dim pedido As Task(Of String) = Proxy(8766)
+        Importar(Sub(m) m.MenuItem4.PerformClick())
+        Assert.Equal("GET http://backoffice.invalid/regente/_plugins/mobile/aPocketArea.php HTTP/1.1", pedido.Result)
+        Assert.Equal({"Importacion de Areas terminada."}, Mensajes)
+        Assert.Equal("12", Filas("select count(*) from areas").Single())
+    End Sub
+End Class
