@@ -15,10 +15,12 @@ Public Class BusqArt
         ' The form is hidden, not closed, so the same instance is shown again.
         Me.Visible = False
     End Sub
-    Private Sub ListView1_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles ListView1.ItemCheck
+    Private Sub ListView1_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles ListView1.ItemChecked
+        ' ItemChecked comes once the check is applied; the items can only be removed after that.
         If ListView1.Items.Count > 0 Then
-            ' SubItems(1) is the id column; column 0 is the zero-width check column.
-            idArticulo = ListView1.FocusedItem.SubItems(1).Text
+            ' SubItems(1) is the id column; column 0 is the zero-width check column. Contar looks
+            ' articles up by barcode, so the chosen article's barcode is what goes back.
+            idArticulo = buscarCodBarras(ListView1.FocusedItem.SubItems(1).Text)
             ListView1.FocusedItem.Checked = False
             Call borrarListView()
             txtBuscar.Text = ""
@@ -35,6 +37,21 @@ Public Class BusqArt
         Next
         ListView1.Refresh()
     End Sub
+    Private Function buscarCodBarras(ByVal idArt As String) As String
+        Dim sqlCommand1 As New System.Data.SqlServerCe.SqlCeCommand("SELECT cod_barras FROM " & TBLARTICULOS & " WHERE id_articulo = @id_articulo", connection)
+        sqlCommand1.Parameters.AddWithValue("@id_articulo", idArt)
+        connection.Open()
+        Try
+            Dim dataReader As System.Data.SqlServerCe.SqlCeDataReader = sqlCommand1.ExecuteReader()
+            ' An article without barcode gives "", which Contar ignores.
+            If dataReader.Read() AndAlso Not dataReader.IsDBNull(0) Then
+                buscarCodBarras = CStr(dataReader(0))
+            End If
+            dataReader.Close()
+        Finally
+            connection.Close()
+        End Try
+    End Function
     Private Sub BusqArt_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         txtBuscar.Focus()
     End Sub

@@ -344,7 +344,7 @@ Partial Class Contar
         '
         'Button1
         '
-        Me.Button1.Location = New System.Drawing.Point(253, 144)
+        Me.Button1.Location = New System.Drawing.Point(206, 175)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(24, 24)
         Me.Button1.TabIndex = 0

@@ -9,7 +9,7 @@ Public Class Contar
     Const COLIDPRESENT = 4
     Const COLIDART = 5
 
-    Private BusqArticulo As New BusqArt
+    Private WithEvents BusqArticulo As New BusqArt
     Private blnVieneDeBuscar As Boolean
     Private blnModificar As Boolean
 
@@ -27,6 +27,8 @@ Public Class Contar
                 lblProv.Visible = False
                 Me.Label8.Visible = True
                 ProveedoresTableAdapter.Fill(Me.RegenteDataSet.proveedores)
+                ' Mono shows the first provider without selecting it; select it as .NET does.
+                cmbProv.SelectedIndex = ProveedoresBindingSource.Position
             Case 2 'Salida
                 strOrigen = "SALIDA"
                 cmbProv.Visible = False
@@ -930,9 +932,10 @@ Public Class Contar
 
     ''' <summary>
     ''' After the BusqArt search window, the chosen code arrives in funciones.idArticulo. It is used
-    ''' once and cleared, and nothing happens while the quantity box is empty.
+    ''' once and cleared, and nothing happens while the quantity box is empty. The form itself may
+    ''' not get the focus back while a child control takes it, so the search window hiding runs it too.
     ''' </summary>
-    Private Sub Contar_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.GotFocus
+    Private Sub Contar_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.GotFocus, BusqArticulo.VisibleChanged
         If blnVieneDeBuscar Then
             If Not (Trim(txtCant.Text) = "") And Not (Trim(funciones.idArticulo) = "") Then
                 txtIdArt.Text = funciones.idArticulo

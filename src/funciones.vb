@@ -358,8 +358,8 @@ Module funciones
                     ElseIf TIPOTRANS = 2 Then
                         lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_origen"))))
                     ElseIf TIPOTRANS = 3 Then
-                        lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_destino"))))
                         lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_origen"))))
+                        lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_destino"))))
                     End If
                 End If
                 ' Each added row takes the focus, so the last row read ends focused.

@@ -10,7 +10,9 @@ Public Class regenteDataSet
     Public Sub New()
         MyBase.New()
         Dim tabla As New DataTable("proveedores")
-        tabla.Columns.Add("id_proveedor", GetType(Integer))
+        ' The id is kept as text: Contar sets cmbProv.SelectedValue from a String, and Mono's ComboBox
+        ' matches the value without converting it to the column type.
+        tabla.Columns.Add("id_proveedor", GetType(String))
         tabla.Columns.Add("proveedor", GetType(String))
         Tables.Add(tabla)
     End Sub

@@ -72,9 +72,10 @@ Public Class InicioTests
                       Abierta(Of ContarCriterios)().cmdNuevo.PerformClick()
                       Dim combo As ComboBox = Abierta(Of Contar)().cmbProv
                       proveedores = Enumerable.Range(0, combo.Items.Count).Select(Function(i) combo.GetItemText(combo.Items(i))).ToList()
+                      proveedores.Add(combo.SelectedValue.ToString())
                       combo.SelectedIndex = 1
                       proveedores.Add(combo.SelectedValue.ToString())
                   End Sub)
-        Assert.Equal({"Textil Andina", "Limpieza Total", "3"}, proveedores)
+        Assert.Equal({"Textil Andina", "Limpieza Total", "7", "3"}, proveedores)
     End Sub
 End Class
