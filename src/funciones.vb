@@ -160,7 +160,7 @@ Module funciones
 #Region "funciones de conexion"
     ''' <summary>
     ''' Fills strData with the whole response body. If the request fails, strData is left untouched
-    ''' and isConnected becomes False.
+    ''' and isConnected becomes False; a request that gets its response sets it back to True.
     ''' </summary>
     Public Sub Conectar(ByVal url As String, ByRef strData As String)
 
@@ -195,6 +195,7 @@ Module funciones
 
                 myWebRequest.Proxy = myProxy
                 response = CType(myWebRequest.GetResponse(), HttpWebResponse)
+                isConnected = True
 
             Catch e As WebException
                 MsgBox("Imposible Conectar con Host")
@@ -208,6 +209,7 @@ Module funciones
                 myWebRequest.Timeout = 800000
                 myWebRequest.ReadWriteTimeout = 800000
                 response = CType(myWebRequest.GetResponse(), HttpWebResponse)
+                isConnected = True
 
             Catch e As WebException
 

@@ -95,8 +95,8 @@ Public Module Server
     Private Function Recibir(ByVal cabRec As String, ByVal detalle As String) As String
         Dim cabecera As List(Of String) = Pares(cabRec)
         Dim lineas As List(Of String) = Pares(detalle)
-        If cabecera Is Nothing OrElse cabecera.Count <> 2 Then Return "0;Cabecera invalida: " & cabRec
-        If lineas Is Nothing OrElse lineas.Count = 0 Then Return "0;Remito sin lineas validas: " & detalle
+        If cabecera Is Nothing OrElse cabecera.Count <> 2 Then Return "Cabecera o recepcion invalida"
+        If lineas Is Nothing OrElse lineas.Count = 0 Then Return "Remito sin lineas validas"
         Dim archivo As String = Path.Combine(Directory.GetCurrentDirectory(), REMITOS)
         Dim numero As Integer = If(File.Exists(archivo), File.ReadAllLines(archivo).Length, 0) + 1
         Dim registro As String = numero & vbTab & String.Join(vbTab, cabecera) & vbTab & String.Join(" / ", lineas)
