@@ -50,16 +50,22 @@ Public Class RemitoTests
         c.btnGrabar.PerformClick()
     End Sub
 
+    ''' <summary>Captures and saves an entry slip from provider 7 with two lines.</summary>
+    Private Shared Function GrabarEntrada() As Contar
+        Dim c As Contar = Nuevo(1)
+        c.cmbProv.SelectedValue = "7"
+        Cabecera(c, "juan", "3", "5")
+        Linea(c, "2", "7790003")
+        Linea(c, "1", "7790001")
+        Grabar(c)
+        Return c
+    End Function
+
     <Fact>
     Public Sub GrabarRemitos_DeCadaTipo_GuardaCabeceraYLineas()
         Preparar()
         EnVentana(Sub()
-                      Dim c As Contar = Nuevo(1)
-                      c.cmbProv.SelectedValue = "7"
-                      Cabecera(c, "juan", "3", "5")
-                      Linea(c, "2", "7790003")
-                      Linea(c, "1", "7790001")
-                      Grabar(c)
+                      Dim c As Contar = GrabarEntrada()
                       c = Nuevo(2)
                       Cabecera(c, "ana", "4", "6")
                       Linea(c, "3", "7790005")
@@ -113,12 +119,7 @@ Public Class RemitoTests
         Preparar()
         Dim vista As String = Nothing
         EnVentana(Sub()
-                      Dim c As Contar = Nuevo(1)
-                      c.cmbProv.SelectedValue = "7"
-                      Cabecera(c, "juan", "3", "5")
-                      Linea(c, "2", "7790003")
-                      Linea(c, "1", "7790001")
-                      Grabar(c)
+                      Dim c As Contar = GrabarEntrada()
                       Dim lista As ContarCriterios = AbrirLista(1)
                       Teclear(lista.txtIdConteo, "1")
                       lista.cmdContinuar.PerformClick()
