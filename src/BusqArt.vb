@@ -19,9 +19,9 @@ Public Class BusqArt
         ' ItemChecked comes once the check is applied; the items can only be removed after that.
         If ListView1.Items.Count > 0 Then
             ' SubItems(1) is the id column; column 0 is the zero-width check column. Contar looks
-            ' articles up by barcode, so the chosen article's barcode is what goes back.
-            idArticulo = buscarCodBarras(ListView1.FocusedItem.SubItems(1).Text)
-            ListView1.FocusedItem.Checked = False
+            ' articles up by barcode, so the checked article's barcode is what goes back.
+            idArticulo = buscarCodBarras(e.Item.SubItems(1).Text)
+            e.Item.Checked = False
             Call borrarListView()
             txtBuscar.Text = ""
             txtBuscar.Focus()
@@ -73,12 +73,12 @@ Public Class BusqArt
             Do While dataReader.Read And i < 5
                 i = i + 1
                 listViewItem1 = New System.Windows.Forms.ListViewItem("")
-                listViewItem1.SubItems.Add(String.Format(CStr(dataReader("id_articulo"))))
+                listViewItem1.SubItems.Add(CStr(dataReader("id_articulo")))
                 ' Ordinal 1 is articulo in the SELECT list, so a null description shows as blank.
                 If dataReader.IsDBNull(1) Then
                     listViewItem1.SubItems.Add("")
                 Else
-                    listViewItem1.SubItems.Add(String.Format(CStr(dataReader("articulo"))))
+                    listViewItem1.SubItems.Add(CStr(dataReader("articulo")))
                 End If
                 ListView1.Items.Add(listViewItem1)
                 ListView1.Refresh()

@@ -7,6 +7,7 @@ Partial Class Contar
     'Puede modificarse usando el Diseñador de Windows Forms. 
     'No lo modifique con el editor de código.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then components.Dispose()
         MyBase.Dispose(disposing)
     End Sub
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl

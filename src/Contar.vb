@@ -141,9 +141,9 @@ Public Class Contar
         EjecutarSQL(strSQL, myDRex, "S"c, strSQLex)
 
         If myDRex.Read Then
-            While myDRex.Read
+            Do
                 cmbProv.Items.Add(New Test(myDRex(txtOnComboCol), myDRex(valOnComboCol), myDRex(txtOnComboCol)))
-            End While
+            Loop While myDRex.Read
         End If
         cmbProv.Visible = True
         connection.Close()
@@ -229,9 +229,9 @@ Public Class Contar
                 End If
             End If
         Else
-            URLAREA = URLBASE & "busqArea.asp?idArea=" & Trim(txtArea.Text)
+            URLAREA = URLBASE & "busqArea.asp?idArea=" & Trim(txt.Text)
             Conectar(URLAREA, URLAREADATA)
-            verificarAreas(URLAREADATA)
+            verificarAreas(URLAREADATA, txt)
         End If
         ' Runs after the lookup, so these focus moves override the one set there. For interno the
         ' origin box leads to the destination box.
@@ -356,6 +356,8 @@ Public Class Contar
         Catch ex As SqlCeException
             MessageBox.Show(ex.Message)
 
+        Finally
+            connection.Close()
         End Try
     End Sub
 
@@ -392,20 +394,24 @@ Public Class Contar
 
     ''' <summary>
     ''' The remote reply is split on ';' and needs at least two fields, id and name. The label then
-    ''' reads "id-name" without spaces.
+    ''' reads "id-name" without spaces: lblDest for the destination box, lblArea otherwise.
     ''' </summary>
-    Private Sub verificarAreas(ByVal strData As String)
+    Private Sub verificarAreas(ByVal strData As String, Optional ByVal txt As TextBox = Nothing)
         Dim strArray() As String
+        Dim txtCaja As TextBox = txtArea, lbl As Label = lblArea, btn As Button = btnArea
+        If txt Is txtDestino Then
+            txtCaja = txtDestino : lbl = lblDest : btn = Button2
+        End If
         If Not (Trim(strData) = "") Then
             strArray = strData.Split(New [Char]() {";"c})
-            txtArea.Visible = False
-            lblArea.Visible = True
-            btnArea.Visible = True
-            lblArea.Text = "" & strArray(0) & "-" & strArray(1)
+            txtCaja.Visible = False
+            lbl.Visible = True
+            btn.Visible = True
+            lbl.Text = "" & strArray(0) & "-" & strArray(1)
             txtSector.Focus()
         Else
             MsgBox("No se pudo encontrar el area solicitada", MsgBoxStyle.Information)
-            txtArea.Focus()
+            txtCaja.Focus()
         End If
 
     End Sub
@@ -467,12 +473,12 @@ Public Class Contar
     End Sub
 
     ''' <summary>
-    ''' Both checks always run, so two messages can appear. A quantity of "" or "0" and a code of ""
-    ''' or "0" are rejected.
+    ''' Both checks always run, so two messages can appear. A quantity of "", "0" or not a number and
+    ''' a code of "" or "0" are rejected.
     ''' </summary>
     Private Function validar() As Boolean
         Dim blnValidado = True
-        If Trim(txtCant.Text) = "" Or Trim(txtCant.Text) = "0" Then
+        If Trim(txtCant.Text) = "" Or Trim(txtCant.Text) = "0" Or Not IsNumeric(Trim(txtCant.Text)) Then
             MsgBox("Debe ingresar una cantidad valida.")
             Habilitar()
             txtCant.Focus()
@@ -529,8 +535,10 @@ Public Class Contar
                 End If
 
                 agregarLineaConteo(dr(1), strCod_barras, dr(0), bultosFactor)
+                dr.Close()
 
             Else
+                dr.Close()
                 ' An unknown code prompts the user only when typed. On reload it is added as
                 ' "Nuevo Articulo" with id 0 without asking. On No or Cancel the caller still
                 ' clears the fields.
@@ -640,8 +648,8 @@ Public Class Contar
                     End If
 
 
-                    ' "hh" is the 12-hour clock and the format has no AM/PM marker.
-                    strFecha = Format(Date.Now(), "yyyy-MM-dd hh:mm:ss")
+                    ' "HH" is the 24-hour clock, so an afternoon time is stored as it is.
+                    strFecha = Format(Date.Now(), "yyyy-MM-dd HH:mm:ss")
                     'preparar la cabecera del remito
                     strCamposCabecera = "INSERT INTO " & TBLCONTEOSCABECERA & " values (" & intIdEditado
                     'armar el string para insertar la cabecera del remito.
@@ -689,6 +697,8 @@ Public Class Contar
                     Next
                 Catch ex As SqlCeException
                     MessageBox.Show("Error al intentar grabar el Remito." & ex.Message)
+                    ' Not saved: no success message, and the lines stay for another Grabar.
+                    Exit Sub
                 Finally
                     connection.Close()
                 End Try
@@ -793,6 +803,15 @@ Public Class Contar
             blnValidado = False
         End If
 
+        If blnValidado = True And TIPOTRANS = 3 And lblDest.Text = "" Then
+            MsgBox("Debe ingresar un area de destino antes de grabar")
+            txtDestino.Visible = True
+            lblDest.Visible = False
+            Button2.Visible = False
+            txtDestino.Focus()
+            blnValidado = False
+        End If
+
         If blnValidado = True Then
             If Trim(txtSector.Text) = "" Then
                 MsgBox("Debe ingresar un sector antes de grabar")
@@ -876,7 +895,7 @@ Public Class Contar
     ''' </summary>
     Private Sub btnModificar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnModificar.Click
         Dim intCont As Integer
-        If Not (Trim(txtCant.Text) = "") And Not (Trim(txtCant.Text) = "0") Then
+        If Not (Trim(txtCant.Text) = "") And Not (Trim(txtCant.Text) = "0") And IsNumeric(Trim(txtCant.Text)) Then
             If Me.ListView1.Items.Count > 0 Then
                 For intCont = 0 To Me.ListView1.Items.Count - 1
                     If Me.ListView1.Items(intCont).Selected Then
@@ -905,7 +924,7 @@ Public Class Contar
         lvi.SubItems.Add(dblCant)
         ' Acum starts at 0 and is set by CalcularAcumulados below.
         lvi.SubItems.Add(CStr(CDbl("0")))
-        lvi.SubItems.Add(String.Format(articulo))
+        lvi.SubItems.Add(CStr(articulo))
         lvi.SubItems.Add(String.Format(cod_barras))
         lvi.SubItems.Add(String.Format(idArt))
 

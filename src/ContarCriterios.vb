@@ -117,7 +117,7 @@ Public Class ContarCriterios
             ' is searched.
             inicializar()
             ' Column 0 is the zero-width check column, so SubItems(1) holds the visible Id.
-            txtIdConteo.Text = ListView1.FocusedItem.SubItems(1).Text
+            txtIdConteo.Text = ListView1.Items(e.Index).SubItems(1).Text
             buscarConteo()
         End If
     End Sub

@@ -301,6 +301,9 @@ Public Class Menu
                 ' LlenarTablaProveedores runs once per chunk and only inserts.
                 VaciarTabla(TBLREMITOSPROV)
             End If
+            If strImportar = "AREAS" Then
+                VaciarTabla(TBLAREAS)
+            End If
             ' A full article import (offset 0) empties TBLARTICULOS only once the server has
             ' answered, so the stored articles are kept when it cannot be reached.
             If strImportar = "ARTICULOS" And progreso = 0 Then
@@ -368,8 +371,10 @@ Public Class Menu
                     Try
                         datosLeidos = DatosWebReader.Read(bufferSalida, 0, nuevoTamanoBuffer)
                         ' Si hay un error por socket inestable limpiamos todo e iniciamos
-                        ' de nuevo el cilo recursivamente
-                    Catch exSock As System.Net.Sockets.SocketException
+                        ' de nuevo el cilo recursivamente. A dropped connection shows up in the
+                        ' read as an IOException, or as a WebException under Mono.
+                    Catch exSock As Exception When TypeOf exSock Is IO.IOException OrElse TypeOf exSock Is Net.WebException
+                        resp.Close()
                         ' Recargamos la pagina nuevamente con los datos que todavia no 
                         ' han sido procesados
                         If strImportar = "ARTICULOS" Then
@@ -446,6 +451,7 @@ Public Class Menu
                 End If
 
             End If
+            dr.Close()
 
             buscaArticulos(ultimo)
 
@@ -460,7 +466,7 @@ Public Class Menu
 
 #End Region
 
-    Public Sub MensajeErrorSql(ByVal contexto As Byte, ByVal ex As SqlCeException)
+    Public Sub MensajeErrorSql(ByVal contexto As Byte, ByVal ex As Exception)
 
         Dim cadMsg As String
         cadMsg = ex.Message
@@ -767,7 +773,7 @@ Public Class Menu
                 ' 20 lines, the third call finds no rows and reaches nuevoConteo through contador
                 ' = 0.
                 If indiceDetalle Mod 10 = 0 Then
-                    mandarDetalle("")
+                    mandarDetalle(conteoRemoto)
                 Else
 
 
@@ -801,9 +807,9 @@ Public Class Menu
         Dim arrCad() As String
         ' datos joins its fields with ";;" but is split on the single char ';', so the empty slot
         ' between the two semicolons becomes its own element and the real fields sit at even
-        ' indexes. Example: "fecha;;usu;;dest;;orig;;sect;;prov" gives arrCad(0)=fecha,
-        ' (2)=id_usuario1, (4)=id_destino, (6)=id_origen, (8)=id_sector, (10)=id_proveedor, with
-        ' every odd index empty.
+        ' indexes. Example: "fecha;;usu;;dest;;orig;;sect;;prov;;area" gives arrCad(0)=fecha,
+        ' (2)=id_usuario1, (4)=id_destino, (6)=id_origen, (8)=id_sector, (10)=id_proveedor,
+        ' (12)=id_area, with every odd index empty.
         arrCad = datos.Split(";")
         Select Case funciones.TIPOTRANS
 
@@ -872,19 +878,19 @@ Public Class Menu
                                         ",,id_area_destino,," + arrCad(4)
             Case 4
 
-                cadCab = "1,|2,"
+                cadCab = "1," + arrCad(12) + "|2,"
 
-                cadCab += arrCad(4) + "|3,"
+                cadCab += arrCad(8) + "|3,"
                 cadCab += CStr(DateTime.Parse(arrCad(0)).Year) & "-"
 
                 cadCab += CStr(DateTime.Parse(arrCad(0)).Month) + "-" + _
                                 CStr(DateTime.Parse(arrCad(0)).Day)
 
-                cadCab += "|4,P|5," + arrCad(1)
+                cadCab += "|4,P|5," + arrCad(2)
 
                 cadRec = "I,,id_remito,,0,,id_recepcion,,1,,fecha,,"
                 cadRec += FormatDateTime(Now, DateFormat.ShortDate) + _
-                             ",,id_usuario_recibio,," + arrCad(1) + _
+                             ",,id_usuario_recibio,," + arrCad(2) + _
                              ",,id_salida,,.$idsalvta.,,id_sujeto,,"
 
             Case 5
@@ -1046,9 +1052,9 @@ Public Class Menu
         While dr.Read
             If Not dr.IsDBNull(0) Then
                 ' Levantar cabecera del conteo y su detalle
-                cadDatos = CStr(Format(dr("fecha"), "yyyy-MM-dd hh:mm:ss") + ";;" & dr("id_usuario1") & ";;" _
+                cadDatos = CStr(Format(dr("fecha"), "yyyy-MM-dd HH:mm:ss") + ";;" & dr("id_usuario1") & ";;" _
                             & dr("id_destino") & ";;" & dr("id_origen") & ";;" & dr("id_sector") _
-                            & ";;" & dr("id_proveedor"))
+                            & ";;" & dr("id_proveedor") & ";;" & dr("id_area"))
 
                 ' levantar cabecera del conteo
                 PrepararCabecera(cadCabRec, cadDatos)
@@ -1059,6 +1065,12 @@ Public Class Menu
                 ' the middle one empty: index 0 holds the lines and index 2 the criteria. A ':'
                 ' inside any value would shift these indexes.
                 Dim detalleCabDetCrit() As Object = (cadDet.Split(":"))
+                ' Without "::" PrepararDetalle failed and closed the connection, so this slip
+                ' counts as failed and the export stops here.
+                If UBound(detalleCabDetCrit) < 2 Then
+                    fallidos = fallidos + 1
+                    Exit While
+                End If
                 Conectar(URLBASE + cad + _
                                     "&cadCabRec=" + _
                                     cadCabRec + "&cadDet=" & detalleCabDetCrit(0) & "&cadDetCrit=" & detalleCabDetCrit(2), _
@@ -1091,6 +1103,7 @@ Public Class Menu
             End If
 
         End While
+        dr.Close()
 
         ' Proceso que procesa el exito o no de exportar todos los remitos del dispositivo
         If fallidos < 1 Then
@@ -1153,8 +1166,6 @@ Public Class Menu
         arr = strData.Split("|")
 
         blnOK = True
-
-        VaciarTabla(TBLAREAS)
 
         ' The connection must be closed on entry, because it is opened here for each chunk and
         ' closed at the end. Open on a connection that is already open throws.
@@ -1261,6 +1272,8 @@ Public Class Menu
                 System.Windows.Forms.MessageBox.Show("Problemas al importar articulos." + ex.Message)
                 connection.Close()
                 funciones.BloquearControles(False)
+                ' The connection is closed, so the rest of this chunk is not inserted.
+                Exit While
 
 
             End Try
@@ -1313,6 +1326,7 @@ Public Class Menu
                     System.Windows.Forms.MessageBox.Show("Problemas al importar proveedores." + ex.Message)
                     connection.Close()
                     funciones.BloquearControles(False)
+                    Exit For
                 End Try
 
             End If

@@ -11,13 +11,12 @@ Public Class SQL
     Private Shared blnexito As Boolean
 
     ''' <summary>
-    ''' A connection that already exists is reused as is, open or not. If Open fails, conn keeps the
-    ''' new unopened object, so later calls skip this block.
+    ''' An open connection is reused; a missing or closed one is replaced by a new one and opened.
     ''' </summary>
     Private Shared Function AbrirConn(ByRef conn As SqlCeConnection) As Boolean
         blnexito = True
         '-------Comprueba si la conexion esta abierta-------------------'
-        If conn Is Nothing Then
+        If conn Is Nothing OrElse conn.State = ConnectionState.Closed Then
             '----------------Abre una nueva conexion-------------------'
             Try
                 conn = New SqlCeConnection
@@ -35,7 +34,7 @@ Public Class SQL
 
     ''' <summary>
     ''' For I, U or D, Datos gets the affected row count; any other type returns an open reader that
-    ''' the caller must close. A failed reader closes conn and leaves msgError unset.
+    ''' the caller must close. A failed reader closes conn and sets msgError.
     ''' </summary>
     Public Shared Function EjecutarSQL(ByVal strSQL As String, ByRef Datos As Object, ByVal tipoConsulta As Char, ByRef msgError As String) As Boolean
         Dim Resultado As Integer = 0
@@ -60,6 +59,7 @@ Public Class SQL
                 Catch ex As Exception
                     conn.Close()
                     blnexito = False
+                    msgError = ex.Message
                 End Try
             End If
 
@@ -85,12 +85,14 @@ Public Class SQL
     End Function
 
     ''' <summary>
-    ''' miTrans is not cleared after a commit.
+    ''' miTrans is cleared after a commit, so later commands run outside it.
     ''' </summary>
     Public Shared Function CommitTran(ByRef conn As SqlCeConnection) As Boolean
         blnexito = True
         Try
             SQL.miTrans.Commit()
+            SQL.miTrans.Dispose()
+            SQL.miTrans = Nothing
         Catch ex As DBConcurrencyException
             blnexito = False
         End Try

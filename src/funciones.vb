@@ -242,7 +242,7 @@ Module funciones
 
     ''' <summary>
     ''' No exception is caught here, so a failed GetResponse reaches the caller with readStream
-    ''' unset.
+    ''' unset. The response stays open for readStream; closing readStream releases it.
     ''' </summary>
     Public Sub connToHost(ByVal url As String, ByRef readStream As StreamReader)
         Dim request As WebRequest = WebRequest.Create(url)
@@ -269,7 +269,6 @@ Module funciones
 
             Dim encode As Encoding = System.Text.Encoding.GetEncoding("utf-8")
             readStream = New StreamReader(responseStream, encode)
-            response.Close()
 
         Else
 
@@ -278,7 +277,6 @@ Module funciones
 
             Dim encode As Encoding = System.Text.Encoding.GetEncoding("utf-8")
             readStream = New StreamReader(responseStream, encode)
-            response.Close()
 
         End If
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -417,6 +415,7 @@ Module funciones
                     End If
             End Select
         End While
+        lector.Close()
     End Sub
 
 #End Region

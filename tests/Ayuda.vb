@@ -40,26 +40,31 @@ Public Module Ayuda
         hilo.Start()
     End Sub
 
-    ''' <summary>A one-request HTTP proxy on 127.0.0.1:puerto that passes the request on to the
-    ''' stand-in server; its result is the request line it got.</summary>
-    Public Function Proxy(ByVal puerto As Integer) As Task(Of String)
+    ''' <summary>An HTTP proxy on 127.0.0.1:puerto that passes one request on to the stand-in server;
+    ''' its result is the request lines it got. With cortar, a first request gets half of its answer
+    ''' before the connection is reset, and the next one is passed on whole.</summary>
+    Public Function Proxy(ByVal puerto As Integer, Optional ByVal cortar As Boolean = False) As Task(Of String)
         Dim escucha As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, puerto)
         escucha.Start()
         Return Task.Run(
             Function()
-                Dim linea As String
-                Using cliente As Net.Sockets.TcpClient = escucha.AcceptTcpClient(), flujo As Net.Sockets.NetworkStream = cliente.GetStream()
-                    Dim lector As New StreamReader(flujo)
-                    linea = lector.ReadLine()
-                    While lector.ReadLine() <> ""
-                    End While
-                    Dim cuerpo() As Byte = New Net.WebClient().DownloadData("http://127.0.0.1:" & Server.PUERTO & New Uri(linea.Split(" "c)(1)).PathAndQuery)
-                    Dim cabecera() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: " & cuerpo.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
-                    flujo.Write(cabecera, 0, cabecera.Length)
-                    flujo.Write(cuerpo, 0, cuerpo.Length)
-                End Using
+                Dim lineas As New List(Of String)
+                For vez As Integer = If(cortar, 0, 1) To 1
+                    Using cliente As Net.Sockets.TcpClient = escucha.AcceptTcpClient(), flujo As Net.Sockets.NetworkStream = cliente.GetStream()
+                        Dim lector As New StreamReader(flujo)
+                        lineas.Add(lector.ReadLine())
+                        While lector.ReadLine() <> ""
+                        End While
+                        Dim cuerpo() As Byte = New Net.WebClient().DownloadData("http://127.0.0.1:" & Server.PUERTO & New Uri(lineas.Last().Split(" "c)(1)).PathAndQuery)
+                        Dim cabecera As String = "HTTP/1.1 200 OK" & vbCrLf & "Content-Length: " & cuerpo.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf
+                        If vez = 0 Then cabecera = "HTTP/1.1 200 OK" & vbCrLf & "Transfer-Encoding: chunked" & vbCrLf & vbCrLf & Hex(cuerpo.Length) & vbCrLf
+                        flujo.Write(Text.Encoding.ASCII.GetBytes(cabecera), 0, cabecera.Length)
+                        flujo.Write(cuerpo, 0, If(vez = 0, cuerpo.Length \ 2, cuerpo.Length))
+                        If vez = 0 Then cliente.Client.LingerState = New Net.Sockets.LingerOption(True, 0)
+                    End Using
+                Next
                 escucha.Stop()
-                Return linea
+                Return String.Join(vbLf, lineas)
             End Function)
     End Function
 

@@ -67,6 +67,19 @@ Public Class ExportarTests
     End Sub
 
     <Fact>
+    Public Sub LineaConCodigoNoNumerico_ElRemitoFallaYQuedaEnElEquipo()
+        Preparar()
+        Ejecutar("insert into conteos_cabecera values (4, 0, 8, '2026-03-07 09:00:00', 'eva', 0, 5, 2)")
+        Ejecutar("insert into conteos_detalle values (4, 1, 0, 1, 'A12')")
+        EnVentana(Sub() AbrirMenu().MenuItem16.PerformClick())
+        Assert.Equal(3, Mensajes.Count)
+        Assert.StartsWith("3. ", Mensajes(0))
+        Assert.Equal("1 Remitos han fallado", Mensajes(1))
+        Assert.Equal({ENTRADA}, Recibidos())
+        Assert.Equal({"2|1", "3|1", "4|1"}, Guardados())
+    End Sub
+
+    <Fact>
     Public Sub ServidorCaido_NoBorraNadaYAlVolverLaExportacionPasa()
         Preparar()
         Detener()

@@ -66,15 +66,71 @@ Public Class ImportarTests
     End Sub
 
     <Fact>
-    Public Sub ImportarArticulos_RegistroCortadoEntreDosLecturas_SeGuardaEntero()
+    Public Sub Importar_DatosDeVariasLecturas_SeGuardanEnteros()
         NuevaCarpeta()
         ' 700 records of 30 characters or more: the 16000-character reads cut one of them.
         File.WriteAllLines(Path.Combine(Carpeta, "articulos.txt"),
                            Enumerable.Range(1, 700).Select(Function(i) i & ",Articulo numero " & i & ",779" & i.ToString("D5") & ",2"))
+        File.WriteAllLines(Path.Combine(Carpeta, "areas.txt"), Enumerable.Range(1, 1200).Select(Function(i) i & ",Area numero " & i))
         IniciarServidor()
-        Importar(Sub(m) m.MenuItem5.PerformClick())
+        Dim etiquetas As List(Of String) = Importar(Sub(m)
+                                                        m.MenuItem5.PerformClick()
+                                                        m.MenuItem4.PerformClick()
+                                                    End Sub)
         Dim articulos As List(Of String) = Filas("select id_articulo, articulo, cod_barras, cant from articulos", 4)
         Assert.Equal(Enumerable.Range(1, 700).Select(Function(i) i & "|Articulo numero " & i & "|779" & i.ToString("D5") & "|2"), articulos)
+        Assert.Equal(Enumerable.Range(1, 1200).Select(Function(i) i & "|Area numero " & i), Filas("select * from areas order by id_area", 2))
+        Assert.Contains("Areas: 1200", etiquetas)
+    End Sub
+
+    <Fact>
+    Public Sub ImportarArticulos_ConexionCortada_RetomaDesdeElUltimoGuardado()
+        NuevaCarpeta("<general><ipServer>backoffice.invalid</ipServer><proxy>1;127.0.0.1;8766;usuario;clave</proxy></general>")
+        File.WriteAllLines(Path.Combine(Carpeta, "articulos.txt"), Enumerable.Range(1, 700).Select(Function(i) i & ",Articulo numero " & i & ",779" & i.ToString("D5") & ",2"))
+        IniciarServidor()
+        Dim pedidos As Task(Of String) = Proxy(8766, cortar:=True)
+        Importar(Sub(m) m.MenuItem5.PerformClick())
+        Dim ids As List(Of String) = Filas("select id_articulo from articulos")
+        Assert.Equal(Enumerable.Range(1, 700).Select(Function(i) CStr(i)), ids)
+        Assert.Matches("progreso=0&.*" & vbLf & ".*progreso=[1-9]", pedidos.Result)
+    End Sub
+
+    <Fact>
+    Public Sub ErrorAlInsertarArticulos_LoDiceSinCaerse()
+        NuevaCarpeta()
+        IniciarServidor()
+        Importar(Sub(m)
+                     Ejecutar("drop table articulos")
+                     m.MenuItem5.PerformClick()
+                 End Sub)
+        Assert.Equal(3, Mensajes.Count)
+        Assert.StartsWith("Problemas al importar articulos.", Mensajes(1))
+        Assert.Equal("Importacion de Articulos terminada.", Mensajes(2))
+    End Sub
+
+    <Fact>
+    Public Sub ConexionSQL_TrasUnaConsultaFallidaOUnaTransaccion_SigueSirviendo()
+        NuevaCarpeta()
+        IniciarServidor()
+        Dim dr As SqlCeDataReader = Nothing
+        Importar(Sub(m)
+                     Assert.False(SQL.EjecutarSQL("select * from tabla_inexistente", dr, "S"c, ""))
+                     m.MenuItem6.PerformClick()
+                     SQL.BeginTran(SQL.conn)
+                     SQL.CommitTran(SQL.conn)
+                     m.MenuItem6.PerformClick()
+                 End Sub)
+        Assert.Equal({"Importacion de Articulos terminada.", "Importacion de Articulos terminada."}, Mensajes)
+        Assert.Equal("13", Filas("select count(*) from articulos").Single())
+    End Sub
+
+    <Fact>
+    Public Sub ConnToHost_DevuelveLaRespuestaParaLeer()
+        NuevaCarpeta()
+        IniciarServidor()
+        Dim lector As StreamReader = Nothing
+        funciones.connToHost("http://127.0.0.1:8765/regente/_plugins/mobile/aPocketArea.php", lector)
+        Assert.StartsWith("1,Depósito Central|2,Ventas|", lector.ReadToEnd())
     End Sub
 
     <Fact>

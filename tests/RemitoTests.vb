@@ -64,6 +64,11 @@ Public Class RemitoTests
     <Fact>
     Public Sub GrabarRemitos_DeCadaTipo_GuardaCabeceraYLineas()
         Preparar()
+        ' An afternoon hour on this machine's clock, whatever time it is.
+        Dim tarde As Integer = (15 - Date.UtcNow.Hour + 24) Mod 24
+        If tarde > 14 Then tarde -= 24
+        Environment.SetEnvironmentVariable("TZ", "Etc/GMT" & If(tarde >= 0, "-" & tarde, "+" & -tarde))
+        TimeZoneInfo.ClearCachedData()
         EnVentana(Sub()
                       Dim c As Contar = GrabarEntrada()
                       c = Nuevo(2)
@@ -80,7 +85,11 @@ Public Class RemitoTests
                      Filas("select id_conteo, id_area, id_sector, id_usuario1, id_origen, id_destino, id_proveedor from conteos_cabecera order by id_conteo", 7))
         Assert.Equal({"1|1|103|24|7790003", "1|2|101|1|7790001", "2|1|105|150|7790005", "3|1|110|6|7790010"},
                      Filas("select * from conteos_detalle order by id_conteo, id_det", 5))
-        Assert.Equal(Today, CDate(Filas("select fecha from conteos_cabecera").First()).Date)
+        Dim fecha As Date = CDate(Filas("select fecha from conteos_cabecera").First())
+        Assert.Equal(Today, fecha.Date)
+        Assert.InRange(fecha.Hour, 15, 16)
+        Environment.SetEnvironmentVariable("TZ", Nothing)
+        TimeZoneInfo.ClearCachedData()
     End Sub
 
     <Fact>
@@ -102,7 +111,9 @@ Public Class RemitoTests
                       Teclear(lista.txtIdConteo, "1")
                       vistas.Add(lista.lblIdConteo.Text & " " & lista.cmdContinuar.Enabled)
                       lista.cmdIdConteo.PerformClick()
-                      lista.ListView1.Items(0).Focused = True
+                      ' Refrescar leaves the last row focused; the checked row is the first.
+                      Ejecutar("insert into conteos_cabecera values (4, 0, 8, '2026-03-07 09:00:00', 'eva', 0, 5, 2)")
+                      lista.cmdRefresh.PerformClick()
                       lista.ListView1.Items(0).Checked = True
                       vistas.Add(lista.lblIdConteo.Text & " " & lista.cmdContinuar.Enabled)
                   End Sub)
@@ -172,7 +183,7 @@ Public Class RemitoTests
                       filas.AddRange(b.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & "|" & i.SubItems(2).Text))
                       Teclear(b.txtBuscar, "tor")
                       c.txtCant.Text = "3"
-                      b.ListView1.Items(1).Focused = True
+                      b.ListView1.Items(0).Focused = True
                       b.ListView1.Items(1).Checked = True
                       filas.Add(b.Visible.ToString())
                       filas.AddRange(LineasDe(c))
@@ -198,9 +209,14 @@ Public Class RemitoTests
                       c.ListView1.Items(0).Checked = True
                       c.btnBorrar.PerformClick()
                       Grabar(c)
+                      c = Nuevo(3)
+                      Cabecera(c, "luis", "1", "7")
+                      Linea(c, "1", "7790010")
+                      Grabar(c)
                   End Sub)
         Assert.Equal({"Debe ingresar un usuario antes de grabar", "Debe ingresar un area antes de grabar",
-                      "Debe ingresar un sector antes de grabar", "El sector ingresado debe ser un numero.", "No hay datos para grabar."}, Mensajes)
+                      "Debe ingresar un sector antes de grabar", "El sector ingresado debe ser un numero.", "No hay datos para grabar.",
+                      "Debe ingresar un area de destino antes de grabar"}, Mensajes)
         Assert.Equal({0, 0, 0, 0}, pestanas)
         Assert.Equal("0", Filas("select count(*) from conteos_cabecera").Single())
     End Sub
@@ -232,10 +248,11 @@ Public Class RemitoTests
                       c.TabControl1.SelectedIndex = 1
                       Linea(c, "0", "7790001")
                       Linea(c, "1", "0")
+                      Linea(c, "dos", "7790001")
                       Teclear(c.txtCant, "2001234567890")
                       detalle = LineasDe(c)
                   End Sub)
-        Assert.Equal({"Debe ingresar una cantidad valida.", "Debe ingresar un articulo valido."}, Mensajes)
+        Assert.Equal({"Debe ingresar una cantidad valida.", "Debe ingresar un articulo valido.", "Debe ingresar una cantidad valida."}, Mensajes)
         Assert.Equal({"50|50|Barbijo|2001234000000|113"}, detalle)
     End Sub
 
@@ -288,18 +305,35 @@ Public Class RemitoTests
         Preparar()
         Dim estado As New List(Of String)
         EnVentana(Sub()
-                      Dim c As Contar = Nuevo(2)
+                      Dim c As Contar = Nuevo(3)
                       c.optRemoto.Checked = True
                       Teclear(c.txtArea, "77")
                       Teclear(c.txtArea, "9")
-                      estado.Add(c.lblArea.Text)
+                      Teclear(c.txtDestino, "12")
+                      estado.Add(c.lblArea.Text & "|" & c.lblDest.Text)
                       c.TabControl1.SelectedIndex = 1
                       Linea(c, "2", "7790003")
                       Linea(c, "1", "555")
                       estado.AddRange(LineasDe(c))
                   End Sub)
         Assert.Equal({"No se pudo encontrar el area solicitada", "No se puede encontrar el articulo ingresado. "}, Mensajes)
-        Assert.Equal({"9-Quirófano", "2|2|Tuerca 3mm|7790003|103"}, estado)
+        Assert.Equal({"9-Quirófano|12-Sistemas", "2|2|Tuerca 3mm|7790003|103"}, estado)
+    End Sub
+
+    <Fact>
+    Public Sub Grabar_ConErrorDeLaBase_NoDiceExitoYConservaLasLineas()
+        Preparar()
+        Dim lineas As List(Of String) = Nothing
+        EnVentana(Sub()
+                      Dim c As Contar = Nuevo(2)
+                      Cabecera(c, "ana", "4", "6")
+                      Linea(c, "3", "7790005")
+                      Ejecutar("drop table conteos_detalle")
+                      Grabar(c)
+                      lineas = LineasDe(c)
+                  End Sub)
+        Assert.StartsWith("Error al intentar grabar el Remito.", Mensajes.Single())
+        Assert.Equal({"150|150|Guantes latex|7790005|105"}, lineas)
     End Sub
 
     <Fact>

@@ -25,6 +25,12 @@ Namespace System.Data.SqlServerCe
             End Set
         End Property
 
+        Public ReadOnly Property State As ConnectionState
+            Get
+                Return Inner.State
+            End Get
+        End Property
+
         Public Sub Open()
             Try
                 Inner.Open()
