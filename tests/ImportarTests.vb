@@ -65,12 +65,17 @@ Public Class ImportarTests
         Assert.Equal("114|Cloro|7790014|4", Filas("select * from articulos where id_articulo = 114", 4).Single())
     End Sub
 
+    ''' <summary>700 articles of 30 characters or more for the stand-in: the 16000-character reads
+    ''' cut one of them.</summary>
+    Private Shared Sub MuchosArticulos()
+        File.WriteAllLines(Path.Combine(Carpeta, "articulos.txt"),
+                           Enumerable.Range(1, 700).Select(Function(i) i & ",Articulo numero " & i & ",779" & i.ToString("D5") & ",2"))
+    End Sub
+
     <Fact>
     Public Sub Importar_DatosDeVariasLecturas_SeGuardanEnteros()
         NuevaCarpeta()
-        ' 700 records of 30 characters or more: the 16000-character reads cut one of them.
-        File.WriteAllLines(Path.Combine(Carpeta, "articulos.txt"),
-                           Enumerable.Range(1, 700).Select(Function(i) i & ",Articulo numero " & i & ",779" & i.ToString("D5") & ",2"))
+        MuchosArticulos()
         File.WriteAllLines(Path.Combine(Carpeta, "areas.txt"), Enumerable.Range(1, 1200).Select(Function(i) i & ",Area numero " & i))
         IniciarServidor()
         Dim etiquetas As List(Of String) = Importar(Sub(m)
@@ -86,7 +91,7 @@ Public Class ImportarTests
     <Fact>
     Public Sub ImportarArticulos_ConexionCortada_RetomaDesdeElUltimoGuardado()
         NuevaCarpeta("<general><ipServer>backoffice.invalid</ipServer><proxy>1;127.0.0.1;8766;usuario;clave</proxy></general>")
-        File.WriteAllLines(Path.Combine(Carpeta, "articulos.txt"), Enumerable.Range(1, 700).Select(Function(i) i & ",Articulo numero " & i & ",779" & i.ToString("D5") & ",2"))
+        MuchosArticulos()
         IniciarServidor()
         Dim pedidos As Task(Of String) = Proxy(8766, cortar:=True)
         Importar(Sub(m) m.MenuItem5.PerformClick())
