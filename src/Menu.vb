@@ -279,18 +279,28 @@ Public Class Menu
 
             ' Provider data is first saved whole to proveedores.txt and then read back from the
             ' file in chunks. The web response is therefore fully consumed before any insert runs.
-            If TIPOTRANS = 6 Then
-                ' 6 es 6 proveedores TIPTRANS agrergar constantes en el futuro
-                F = New IO.StreamWriter("proveedores.txt")
-                F.WriteLine(DatosWebReader.ReadToEnd)
-                F.Flush()
-                F.Close()
+            Try
+                If TIPOTRANS = 6 Then
+                    ' 6 es 6 proveedores TIPTRANS agrergar constantes en el futuro
+                    F = New IO.StreamWriter("proveedores.txt")
+                    F.WriteLine(DatosWebReader.ReadToEnd)
+                    F.Flush()
+                    F.Close()
 
-                DataStream = New IO.StreamReader("proveedores.txt")
-                datosLeidos = DataStream.Read(bufferSalida, 0, nuevoTamanoBuffer)
-            Else
-                datosLeidos = DatosWebReader.Read(bufferSalida, 0, nuevoTamanoBuffer)
-            End If
+                    DataStream = New IO.StreamReader("proveedores.txt")
+                    datosLeidos = DataStream.Read(bufferSalida, 0, nuevoTamanoBuffer)
+                Else
+                    datosLeidos = DatosWebReader.Read(bufferSalida, 0, nuevoTamanoBuffer)
+                End If
+                ' A connection dropped before the first chunk is read fails like one that cannot
+                ' be made: no table has been emptied yet, so the stored rows are kept.
+            Catch exSock As Exception When TypeOf exSock Is IO.IOException OrElse TypeOf exSock Is Net.WebException
+                If F IsNot Nothing Then F.Close()
+                MsgBox("Imposible Conectar con Host (URL:" & url & ")")
+                isConnected = False
+                resp.Close()
+                Exit Sub
+            End Try
 
             Dim contador As Integer = 0
             Dim lineaContado As String = ""

@@ -41,15 +41,16 @@ Public Module Ayuda
     End Sub
 
     ''' <summary>An HTTP proxy on 127.0.0.1:puerto that passes one request on to the stand-in server;
-    ''' its result is the request lines it got. With cortar, a first request gets half of its answer
-    ''' before the connection is reset, and the next one is passed on whole.</summary>
-    Public Function Proxy(ByVal puerto As Integer, Optional ByVal cortar As Boolean = False) As Task(Of String)
+    ''' its result is the request lines it got. With cortarEn, a first request gets that many bytes
+    ''' of its answer's body before the connection is closed; when that is more than none, the next
+    ''' request is passed on whole.</summary>
+    Public Function Proxy(ByVal puerto As Integer, Optional ByVal cortarEn As Integer = -1) As Task(Of String)
         Dim escucha As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, puerto)
         escucha.Start()
         Return Task.Run(
             Function()
                 Dim lineas As New List(Of String)
-                For vez As Integer = If(cortar, 0, 1) To 1
+                For vez As Integer = If(cortarEn < 0, 1, 0) To If(cortarEn = 0, 0, 1)
                     Using cliente As Net.Sockets.TcpClient = escucha.AcceptTcpClient(), flujo As Net.Sockets.NetworkStream = cliente.GetStream()
                         Dim lector As New StreamReader(flujo)
                         lineas.Add(lector.ReadLine())
@@ -57,10 +58,16 @@ Public Module Ayuda
                         End While
                         Dim cuerpo() As Byte = New Net.WebClient().DownloadData("http://127.0.0.1:" & Server.PUERTO & New Uri(lineas.Last().Split(" "c)(1)).PathAndQuery)
                         Dim cabecera As String = "HTTP/1.1 200 OK" & vbCrLf & "Content-Length: " & cuerpo.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf
-                        If vez = 0 Then cabecera = "HTTP/1.1 200 OK" & vbCrLf & "Transfer-Encoding: chunked" & vbCrLf & vbCrLf & Hex(cuerpo.Length) & vbCrLf
+                        If vez = 0 Then cabecera = "HTTP/1.1 200 OK" & vbCrLf & "Transfer-Encoding: chunked" & vbCrLf & vbCrLf & If(cortarEn > 0, Hex(cortarEn) & vbCrLf, "")
                         flujo.Write(Text.Encoding.ASCII.GetBytes(cabecera), 0, cabecera.Length)
-                        flujo.Write(cuerpo, 0, If(vez = 0, cuerpo.Length \ 2, cuerpo.Length))
-                        If vez = 0 Then cliente.Client.LingerState = New Net.Sockets.LingerOption(True, 0)
+                        flujo.Write(cuerpo, 0, If(vez = 0, cortarEn, cuerpo.Length))
+                        If vez = 0 Then
+                            ' The rest is announced as a chunk of its own that never comes, and the
+                            ' program reads what was sent before it learns of the close.
+                            Dim resto() As Byte = Text.Encoding.ASCII.GetBytes(If(cortarEn > 0, vbCrLf, "") & Hex(cuerpo.Length - cortarEn) & vbCrLf)
+                            flujo.Write(resto, 0, resto.Length)
+                            Thread.Sleep(1000)
+                        End If
                     End Using
                 Next
                 escucha.Stop()

@@ -93,11 +93,17 @@ Public Class ImportarTests
         NuevaCarpeta("<general><ipServer>backoffice.invalid</ipServer><proxy>1;127.0.0.1;8766;usuario;clave</proxy></general>")
         MuchosArticulos()
         IniciarServidor()
-        Dim pedidos As Task(Of String) = Proxy(8766, cortar:=True)
+        ' The cut comes after the first 16000-character read, inside the read loop.
+        Dim pedidos As Task(Of String) = Proxy(8766, cortarEn:=20000)
         Importar(Sub(m) m.MenuItem5.PerformClick())
         Dim ids As List(Of String) = Filas("select id_articulo from articulos")
         Assert.Equal(Enumerable.Range(1, 700).Select(Function(i) CStr(i)), ids)
         Assert.Matches("progreso=0&.*" & vbLf & ".*progreso=[1-9]", pedidos.Result)
+        ' A cut before the first read is a failed connection, and the stored articles stay.
+        pedidos = Proxy(8766, cortarEn:=0)
+        Importar(Sub(m) m.MenuItem5.PerformClick())
+        Assert.Equal({"Imposible Conectar con Host (URL:http://backoffice.invalid/regente/_plugins/mobile/aPocketArticulo.php?progreso=0&ventana=2500)"}, Mensajes)
+        Assert.Equal(ids, Filas("select id_articulo from articulos"))
     End Sub
 
     <Fact>
