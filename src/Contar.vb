@@ -589,17 +589,17 @@ Public Class Contar
 
         ' Column 5 is parsed with CInt, so every row must hold a whole-number article id. Lines
         ' added as "Nuevo Articulo" carry 0 and therefore share one running total.
-        intMax = CInt(Me.ListView1.Items(indice).SubItems.Item(5).Text)
+        intMax = CInt(Me.ListView1.Items(indice).SubItems.Item(COLIDART).Text)
         For intCont = 0 To Me.ListView1.Items.Count - 1
             contAux = 0
-            If intMax = CInt(Me.ListView1.Items(intCont).SubItems.Item(5).Text) Then
+            If intMax = CInt(Me.ListView1.Items(intCont).SubItems.Item(COLIDART).Text) Then
                 For i = 0 To intCont
-                    If intMax = CInt(Me.ListView1.Items(i).SubItems.Item(5).Text) Then
-                        contAux = contAux + Me.ListView1.Items(i).SubItems.Item(1).Text
+                    If intMax = CInt(Me.ListView1.Items(i).SubItems.Item(COLIDART).Text) Then
+                        contAux = contAux + Me.ListView1.Items(i).SubItems.Item(COLCANT).Text
                         If i = indice And cond = False Then
-                            contAux = contAux - ListView1.Items(i).SubItems.Item(1).Text
+                            contAux = contAux - ListView1.Items(i).SubItems.Item(COLCANT).Text
                         End If
-                        Me.ListView1.Items(i).SubItems.Item(2).Text = contAux
+                        Me.ListView1.Items(i).SubItems.Item(COLACUMULADO).Text = contAux
                     End If
                 Next
             End If
@@ -675,17 +675,17 @@ Public Class Contar
                     Dim cod_barras As String
                     For idx As Integer = 0 To Me.ListView1.Items.Count - 1
                         ' Column 4 holds the barcode; an empty one is stored as NULL.
-                        If Me.ListView1.Items(idx).SubItems(4).Text = "" Then
+                        If Me.ListView1.Items(idx).SubItems(COLIDPRESENT).Text = "" Then
                             cod_barras = "null"
                         Else
-                            cod_barras = ListView1.Items(idx).SubItems(4).Text
+                            cod_barras = ListView1.Items(idx).SubItems(COLIDPRESENT).Text
                         End If
                         ' The column text goes through CInt first, so the stored quantity is a
                         ' whole number.
-                        intBultos = CDbl(comaApunto(Trim(CInt(ListView1.Items(idx).SubItems(1).Text))))
+                        intBultos = CDbl(comaApunto(Trim(CInt(ListView1.Items(idx).SubItems(COLCANT).Text))))
                         ' id_det is the row position plus the offset. For example, an offset of 4
                         ' with three rows gives 5, 6, 7.
-                        strSql = "INSERT INTO " & TBLCONTEOSDETALLE & " values (" & intIdEditado & "," & idx + 1 + intContDetalle & "," & CInt(ListView1.Items(idx).SubItems(5).Text) & "," & intBultos & ",@cod_barras )"
+                        strSql = "INSERT INTO " & TBLCONTEOSDETALLE & " values (" & intIdEditado & "," & idx + 1 + intContDetalle & "," & CInt(ListView1.Items(idx).SubItems(COLIDART).Text) & "," & intBultos & ",@cod_barras )"
 
                         Dim SQLCmdDetail As New SqlCeCommand(strSql, connection)
                         If cod_barras = "null" Then
@@ -899,7 +899,7 @@ Public Class Contar
             If Me.ListView1.Items.Count > 0 Then
                 For intCont = 0 To Me.ListView1.Items.Count - 1
                     If Me.ListView1.Items(intCont).Selected Then
-                        Me.ListView1.Items(intCont).SubItems.Item(1).Text = Trim(txtCant.Text)
+                        Me.ListView1.Items(intCont).SubItems.Item(COLCANT).Text = Trim(txtCant.Text)
                         Me.ListView1.Items(intCont).Checked = False
                         CalcularAcumulados(True, intCont)
                     End If
