@@ -15,7 +15,7 @@ Public Class BusqArt
         ' The form is hidden, not closed, so the same instance is shown again.
         Me.Visible = False
     End Sub
-    Private Sub ListView1_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles ListView1.ItemChecked
+    Private Sub ListView1_ItemChecked(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles ListView1.ItemChecked
         ' ItemChecked comes once the check is applied; the items can only be removed after that.
         If ListView1.Items.Count > 0 Then
             ' SubItems(1) is the id column; column 0 is the zero-width check column. Contar looks

@@ -19,7 +19,7 @@ Public Class Contar
     End Sub
 
     Private Sub Contar_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strOrigen, strSQL, strIdUsuario As String
+        Dim strOrigen, strSQL, strIdProveedor As String
         'Levantar el titulo del formulario de acuerdo al tipo de transacción que fue elejido.
         Select Case TIPOTRANS
             Case 1 'Entrada
@@ -75,8 +75,8 @@ Public Class Contar
                         Select Case TIPOTRANS
                             Case 1
                                 txtArea.Text = Trim(dr("id_destino"))
-                                strIdUsuario = Trim(dr("id_proveedor"))
-                                cmbProv.SelectedValue = strIdUsuario
+                                strIdProveedor = Trim(dr("id_proveedor"))
+                                cmbProv.SelectedValue = strIdProveedor
                             Case 2
                                 txtArea.Text = Trim(dr("id_origen"))
                                 cmbProv.Visible = False
@@ -156,7 +156,7 @@ Public Class Contar
     ''' leaves it True.
     ''' </summary>
     Private Function verificarExistTablas() As Boolean
-        Dim blnExisteCabecera As Boolean = True
+        Dim blnExistenTablas As Boolean = True
 
         Try
 
@@ -166,7 +166,7 @@ Public Class Contar
             Dim drt As SqlCeDataReader = MySQLCommand.ExecuteReader()
 
             If Not (drt.Read) Then
-                blnExisteCabecera = False
+                blnExistenTablas = False
             End If
 
             drt.Close()
@@ -177,7 +177,7 @@ Public Class Contar
             Dim drt2 As SqlCeDataReader = secondSQLCommand.ExecuteReader()
 
             If Not (drt2.Read) Then
-                blnExisteCabecera = False
+                blnExistenTablas = False
             End If
 
             drt2.Close()
@@ -185,7 +185,7 @@ Public Class Contar
             MessageBox.Show(ex.Message)
         End Try
 
-        Return blnExisteCabecera
+        Return blnExistenTablas
     End Function
 
     Private Sub txtUsuario_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtUsuario.KeyPress
@@ -282,7 +282,7 @@ Public Class Contar
     Private Sub busquedaLocalArea(ByVal objTxt As TextBox)
         Dim strSqlEx, strDestino As String
 
-        Dim myMySQLCommand, myMySQLC2 As SqlCeCommand
+        Dim mySQLCommand, mySQLCommand2 As SqlCeCommand
         Dim myDR As SqlCeDataReader
         'busqueda del area y sector segun el numero de id_area ingresado.
         Try
@@ -301,9 +301,9 @@ Public Class Contar
 
             If TIPOTRANS = 3 Then
                 If objTxt.Name = "txtArea" Then
-                    myMySQLC2 = New SqlCeCommand(strSqlEx, connection)
-                    myMySQLC2.Connection.Open()
-                    Dim drt As SqlCeDataReader = myMySQLC2.ExecuteReader()
+                    mySQLCommand2 = New SqlCeCommand(strSqlEx, connection)
+                    mySQLCommand2.Connection.Open()
+                    Dim drt As SqlCeDataReader = mySQLCommand2.ExecuteReader()
 
                     If drt.Read Then
                         lblArea.Text = Trim(txtArea.Text) & " - " & drt(0)
@@ -315,7 +315,7 @@ Public Class Contar
                         MsgBox("No se puede encontrar el area ingresada.")
                         txtArea.Focus()
                     End If
-                    myMySQLC2.Connection.Close()
+                    mySQLCommand2.Connection.Close()
                 End If
 
                 If objTxt.Name = "txtDestino" Then
@@ -336,10 +336,10 @@ Public Class Contar
                     secondMySQLCommand.Connection.Close()
                 End If
             End If
-            myMySQLCommand = New SqlCeCommand(strSqlEx, connection)
+            mySQLCommand = New SqlCeCommand(strSqlEx, connection)
             If Not (TIPOTRANS = 3) Then
-                myMySQLCommand.Connection.Open()
-                myDR = myMySQLCommand.ExecuteReader()
+                mySQLCommand.Connection.Open()
+                myDR = mySQLCommand.ExecuteReader()
 
                 If myDR.Read Then
                     lblArea.Text = Trim(txtArea.Text) & " - " & myDR(0)
@@ -351,7 +351,7 @@ Public Class Contar
                     MsgBox("No se puede encontrar el area ingresada.")
                     txtArea.Focus()
                 End If
-                myMySQLCommand.Connection.Close()
+                mySQLCommand.Connection.Close()
             End If
         Catch ex As SqlCeException
             MessageBox.Show(ex.Message)

@@ -1,4 +1,4 @@
-Imports System.Data.sqlserverce
+Imports System.Data.SqlServerCe
 
 Public Class ContarCriterios
     Inherits System.Windows.Forms.Form
@@ -96,19 +96,19 @@ Public Class ContarCriterios
     End Sub
 
     Private Sub cmdContinuar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdContinuar.Click
-        Dim nombre As New Contar
-        nombre.txtIdConteo.Text = Trim(Me.txtIdConteo.Text)
+        Dim frmContar As New Contar
+        frmContar.txtIdConteo.Text = Trim(Me.txtIdConteo.Text)
         If Me.rbMostrar.Checked = True Then
             ' With rbNoMostrar chosen, lblModificar keeps whatever text Contar gives it.
-            nombre.lblModificar.Text = "MOSTRAR"
+            frmContar.lblModificar.Text = "MOSTRAR"
         End If
-        nombre.Show()
+        frmContar.Show()
     End Sub
 
     Private Sub cmdNuevo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNuevo.Click
-        Dim nombre As New Contar
-        nombre.txtIdConteo.Text = "0"
-        nombre.Show()
+        Dim frmContar As New Contar
+        frmContar.txtIdConteo.Text = "0"
+        frmContar.Show()
     End Sub
 
     Private Sub ListView1_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles ListView1.ItemCheck
@@ -125,7 +125,7 @@ Public Class ContarCriterios
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRefresh.Click
+    Private Sub cmdRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRefresh.Click
         funciones.connection.Open()
         Dim tipo As String
         Select Case funciones.TIPOTRANS

@@ -745,7 +745,7 @@ Public Class Menu
     Private Sub enviarDatos(ByVal cabOdet As String, ByVal cadConteo As String, _
                     ByVal cadDet As String, ByVal cadRecepcion As String)
         Dim Salida As String
-        Funciones.Conectar(URLBASE + cad + _
+        funciones.Conectar(URLBASE + cad + _
                     "&cabOdet=" & cabOdet + _
                     "&idConteo=" + CStr(conteoRemoto) + _
                     "&cadConteo=" + cadConteo + _
@@ -1745,7 +1745,7 @@ Public Class Menu
 
     End Sub
 
-    Private Sub MenuItem14_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
+    Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
         ' cargar variable de host
         inicializar()
         ' progreso restarts at 0 so the "Proveedores:" label counts only this run.

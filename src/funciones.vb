@@ -114,8 +114,8 @@ Module funciones
             cmd9.ExecuteNonQuery()
 
             sql = "create table " + TBLREMITOSPROV + " (id_proveedor int,proveedor nvarchar(128))"
-            Dim proeevcmd As SqlCeCommand = New SqlCeCommand(sql, connection)
-            proeevcmd.ExecuteNonQuery()
+            Dim provcmd As SqlCeCommand = New SqlCeCommand(sql, connection)
+            provcmd.ExecuteNonQuery()
             sql = "create index index_id_proveedor on " + TBLREMITOSPROV + " (id_proveedor)"
             Dim prov2cmd As SqlCeCommand = New SqlCeCommand(sql, connection)
             prov2cmd.ExecuteNonQuery()
@@ -287,8 +287,8 @@ Module funciones
     ''' Keeps only what follows the first blank line (CRLF CRLF), e.g. "H: v" CRLF CRLF "body" gives
     ''' "body". With no blank line, InStr is 0 and the first 3 characters are dropped.
     ''' </summary>
-    Public Sub QuitarHeader(ByRef DonnEE As Object)
-        DonnEE = Mid(DonnEE, InStr(1, DonnEE, vbCrLf & vbCrLf) + 4)
+    Public Sub QuitarHeader(ByRef datos As Object)
+        datos = Mid(datos, InStr(1, datos, vbCrLf & vbCrLf) + 4)
     End Sub
 #End Region
 
