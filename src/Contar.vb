@@ -130,7 +130,6 @@ Public Class Contar
     End Sub
 
     Private Sub LlenarComboSQL(ByVal objCombo As ComboBox, ByVal strSQL As String, ByVal txtOnComboCol As String, ByVal valOnComboCol As String)
-        Dim blnContinuar As Object = True
         Dim strSQLex As String
         Dim myDRex As SqlCeDataReader
         cmbProv.Items.Clear()
@@ -148,7 +147,6 @@ Public Class Contar
         cmbProv.Visible = True
         connection.Close()
         myDRex = Nothing
-        blnContinuar = False
     End Sub
 
     ''' <summary>
@@ -403,7 +401,7 @@ Public Class Contar
             txtCaja = txtDestino : lbl = lblDest : btn = Button2
         End If
         If Not (Trim(strData) = "") Then
-            strArray = strData.Split(New [Char]() {";"c})
+            strArray = strData.Split(New Char() {";"c})
             txtCaja.Visible = False
             lbl.Visible = True
             btn.Visible = True
@@ -568,7 +566,7 @@ Public Class Contar
     Private Sub verificarArticulos(ByVal strData As String)
         Dim strArray() As String
         If Not (Trim(strData) = "") Then
-            strArray = strData.Split(New [Char]() {";"c})
+            strArray = strData.Split(New Char() {";"c})
             agregarLineaConteo(Trim(strArray(1)), Trim(strArray(2)), Trim(strArray(0)), 1)
         Else
             MsgBox("No se puede encontrar el articulo ingresado. ", MsgBoxStyle.Information)
@@ -610,7 +608,6 @@ Public Class Contar
         Dim intContDetalle As Long
         Dim strSql As String
         Dim intIdEditado, intBultos As Integer
-        Dim blnContinuar As Boolean = True
         Dim strIdProv As String = "NULL"
         Dim strFecha, strCamposCabecera As String
 
@@ -682,7 +679,7 @@ Public Class Contar
                         End If
                         ' The column text goes through CInt first, so the stored quantity is a
                         ' whole number.
-                        intBultos = CDbl(comaApunto(Trim(CInt(ListView1.Items(idx).SubItems(COLCANT).Text))))
+                        intBultos = CInt(ListView1.Items(idx).SubItems(COLCANT).Text)
                         ' id_det is the row position plus the offset. For example, an offset of 4
                         ' with three rows gives 5, 6, 7.
                         strSql = "INSERT INTO " & TBLCONTEOSDETALLE & " values (" & intIdEditado & "," & idx + 1 + intContDetalle & "," & CInt(ListView1.Items(idx).SubItems(COLIDART).Text) & "," & intBultos & ",@cod_barras )"
@@ -923,10 +920,10 @@ Public Class Contar
 
         lvi.SubItems.Add(dblCant)
         ' Acum starts at 0 and is set by CalcularAcumulados below.
-        lvi.SubItems.Add(CStr(CDbl("0")))
+        lvi.SubItems.Add("0")
         lvi.SubItems.Add(CStr(articulo))
-        lvi.SubItems.Add(String.Format(cod_barras))
-        lvi.SubItems.Add(String.Format(idArt))
+        lvi.SubItems.Add(CStr(cod_barras))
+        lvi.SubItems.Add(CStr(idArt))
 
         ListView1.Items.Add(lvi).Focused = True
         ListView1.Items().Item(Me.ListView1.Items.Count - 1).Selected = True

@@ -729,7 +729,7 @@ Public Class Menu
 
 
         Catch exSQL As SqlCeException
-            System.Windows.Forms.MessageBox.Show(exSQL.Message.ToString)
+            System.Windows.Forms.MessageBox.Show(exSQL.Message)
             connection.Close()
 
 
@@ -1062,9 +1062,9 @@ Public Class Menu
         While dr.Read
             If Not dr.IsDBNull(0) Then
                 ' Levantar cabecera del conteo y su detalle
-                cadDatos = CStr(Format(dr("fecha"), "yyyy-MM-dd HH:mm:ss") + ";;" & dr("id_usuario1") & ";;" _
+                cadDatos = Format(dr("fecha"), "yyyy-MM-dd HH:mm:ss") + ";;" & dr("id_usuario1") & ";;" _
                             & dr("id_destino") & ";;" & dr("id_origen") & ";;" & dr("id_sector") _
-                            & ";;" & dr("id_proveedor") & ";;" & dr("id_area"))
+                            & ";;" & dr("id_proveedor") & ";;" & dr("id_area")
 
                 ' levantar cabecera del conteo
                 PrepararCabecera(cadCabRec, cadDatos)
@@ -1074,7 +1074,7 @@ Public Class Menu
                 ' "::" between the detail lines and the criteria splits on ':' into three parts,
                 ' the middle one empty: index 0 holds the lines and index 2 the criteria. A ':'
                 ' inside any value would shift these indexes.
-                Dim detalleCabDetCrit() As Object = (cadDet.Split(":"))
+                Dim detalleCabDetCrit() As String = cadDet.Split(":")
                 ' Without "::" PrepararDetalle failed and closed the connection, so this slip
                 ' counts as failed and the export stops here.
                 If UBound(detalleCabDetCrit) < 2 Then
@@ -1202,7 +1202,7 @@ Public Class Menu
                     command.ExecuteNonQuery()
                 Catch ex As SqlCeException
                     blnOK = False
-                    MsgBox("Ocurrio un error al insertar registro. Detalle: " + ex.Message.ToString)
+                    MsgBox("Ocurrio un error al insertar registro. Detalle: " + ex.Message)
                     BloquearControles(False)
                 End Try
                 progreso += 1
@@ -1251,17 +1251,17 @@ Public Class Menu
             If Trim(campos(1)) = "" Or campos(1).Length < 1 Then
                 nombre = DBNull.Value
             Else
-                nombre = campos(1).ToString
+                nombre = campos(1)
             End If
             If Trim(campos(2)) = "" Then
                 codbarra = DBNull.Value
             Else
-                codbarra = campos(2).ToString
+                codbarra = campos(2)
             End If
             If Trim(campos(3)) = "" Then
                 clave = DBNull.Value
             Else
-                clave = campos(3).ToString
+                clave = campos(3)
             End If
             Try
 

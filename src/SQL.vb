@@ -37,10 +37,6 @@ Public Class SQL
     ''' the caller must close. A failed reader closes conn and sets msgError.
     ''' </summary>
     Public Shared Function EjecutarSQL(ByVal strSQL As String, ByRef Datos As Object, ByVal tipoConsulta As Char, ByRef msgError As String) As Boolean
-        Dim Resultado As Integer = 0
-        Dim cantidad As Integer = 0
-        blnexito = True
-
         blnexito = AbrirConn(conn)
         If blnexito Then
             ' SET de la coneccion + TIPO + STRING
@@ -72,7 +68,6 @@ Public Class SQL
     ''' commands join it.
     ''' </summary>
     Public Shared Function BeginTran(ByRef conn As SqlCeConnection) As Boolean
-        blnexito = True
         blnexito = AbrirConn(conn)
         If blnexito Then
             Try

@@ -168,9 +168,6 @@ Module funciones
         ServicePointManager.DefaultConnectionLimit = 24
 
         Dim responseStream As Stream
-        Dim Tam As Integer
-        Dim x As String
-        Dim xml As String
         Dim proxy As ArrayList
         Dim response As HttpWebResponse
 
@@ -223,16 +220,13 @@ Module funciones
             Dim encode As Encoding = System.Text.Encoding.GetEncoding("utf-8")
             Dim RespStream As New StreamReader(responseStream, encode)
             ' A VB array bound of 1024 gives 1025 chars; only 1024 are filled per read.
-            Dim read As [Char]() = New [Char](1024) {}
+            Dim read As Char() = New Char(1024) {}
             Dim count As Integer = RespStream.Read(read, 0, 1024)
             strData = ""
-            Tam = 0
-            x = ""
-            xml = ""
             ''''''' Leo primeros 1024 y continuo
             While count > 0 ' mientras cant_leidos sea positiva
 
-                Dim strResponse As New [String](read, 0, count)
+                Dim strResponse As New String(read, 0, count)
                 strData += strResponse
                 count = RespStream.Read(read, 0, 1024)
             End While
@@ -340,26 +334,26 @@ Module funciones
 
                 ' The first cell is blank, so data starts at the first subitem.
                 lvitem = New ListViewItem("")
-                lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_conteo"))))
+                lvitem.SubItems.Add(CStr(drCabecera.Item("id_conteo")))
                 If TIPOTRANS = 4 Then
 
-                    lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_area"))))
+                    lvitem.SubItems.Add(CStr(drCabecera.Item("id_area")))
 
-                    lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_sector"))))
-                    lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_usuario1"))))
-                    lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("fecha"))))
+                    lvitem.SubItems.Add(CStr(drCabecera.Item("id_sector")))
+                    lvitem.SubItems.Add(CStr(drCabecera.Item("id_usuario1")))
+                    lvitem.SubItems.Add(CStr(drCabecera.Item("fecha")))
 
                 Else
-                    lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_sector"))))
-                    lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_usuario1"))))
-                    lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("fecha"))))
+                    lvitem.SubItems.Add(CStr(drCabecera.Item("id_sector")))
+                    lvitem.SubItems.Add(CStr(drCabecera.Item("id_usuario1")))
+                    lvitem.SubItems.Add(CStr(drCabecera.Item("fecha")))
                     If TIPOTRANS = 1 Then
-                        lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_destino"))))
+                        lvitem.SubItems.Add(CStr(drCabecera.Item("id_destino")))
                     ElseIf TIPOTRANS = 2 Then
-                        lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_origen"))))
+                        lvitem.SubItems.Add(CStr(drCabecera.Item("id_origen")))
                     ElseIf TIPOTRANS = 3 Then
-                        lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_origen"))))
-                        lvitem.SubItems.Add(String.Format(CStr(drCabecera.Item("id_destino"))))
+                        lvitem.SubItems.Add(CStr(drCabecera.Item("id_origen")))
+                        lvitem.SubItems.Add(CStr(drCabecera.Item("id_destino")))
                     End If
                 End If
                 ' Each added row takes the focus, so the last row read ends focused.
