@@ -19,7 +19,7 @@ Public Class ContarCriterios
 
     Private Sub txtIdConteo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtIdConteo.KeyPress
         ' Enter with blank text does nothing.
-        If e.KeyChar = Chr(13) And Trim(Me.txtIdConteo.Text) <> "" Then
+        If e.KeyChar = Microsoft.VisualBasic.ChrW(Keys.Enter) And Trim(Me.txtIdConteo.Text) <> "" Then
             buscarConteo()
         End If
     End Sub
