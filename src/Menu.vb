@@ -302,7 +302,6 @@ Public Class Menu
                 Exit Sub
             End Try
 
-            Dim contador As Integer = 0
             Dim lineaContado As String = ""
             Dim linPartes As String = ""
 
@@ -347,12 +346,6 @@ Public Class Menu
                     ' ending in '|'. The LlenarTabla methods rely on that and skip the last, empty
                     ' element after Split.
                     If bufferTransiente(t) = "|" Then
-                        ' si cierra una linea crear variables locales para
-                        ' ir incrementando en cada llamado
-
-
-                        contador = contador + 1
-
                         lineaContado = lineaContado & linPartes
                         ' reseteo linea
                         linPartes = ""
